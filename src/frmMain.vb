@@ -13,7 +13,8 @@ Public Class frmMain
         Else
             ' Only an existing data file starts in the tray; on first run the form stays visible
             ' so the list can be filled in.
-            Me.WindowState = FormWindowState.Minimized 'Show in Tray
+            ' Hidden once the program has shown the form; Mono hangs when Load minimizes it.
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Hide)) 'Show in Tray
         End If
         'Build Proxy List
         BuildProxyList()
@@ -47,7 +48,7 @@ Public Class frmMain
         My.Computer.FileSystem.WriteAllText(DataPath, strSource, False)
     End Sub
     Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        ' Setting WindowState to Minimized, including from Load, arrives here, which hides the
+        ' Setting WindowState to Minimized, as Save & Hide does, arrives here, which hides the
         ' form so only the tray icon remains.
         If Me.WindowState = FormWindowState.Minimized Then
             Me.Hide()
@@ -59,6 +60,9 @@ Public Class frmMain
         End If
     End Sub
     Private Sub mnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuExit.Click
+        ' Mono's NotifyIcon is not disposed with the form's components; left to its finalizer,
+        ' it keeps the ended program from exiting.
+        objTray.Dispose()
         Me.Close()
     End Sub
     Private Sub mnuShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuShow.Click
@@ -124,7 +128,7 @@ Public Class frmMain
         Select Case LCase(dataType)
             Case Is = "n" 'Numeric
                 Dim i As Integer
-                For i = strVal.Length To 1 Step -1
+                For i = Len(strVal) To 1 Step -1
                     If Not IsNumeric(Mid(strVal, i, 1)) Then
                         ' Replace removes every copy of that character, not only the one at i,
                         ' e.g. "8,0,80" becomes "8080".
