@@ -56,7 +56,8 @@ Public Class JobTests
     ' What setProxy was last run with; Shell does not wait for it.
     Private Function Recorded() As String
         For i As Integer = 1 To 100
-            If IO.File.Exists(record) AndAlso IO.File.ReadAllText(record) <> "" Then Return IO.File.ReadAllText(record).Trim()
+            Dim text As String = If(IO.File.Exists(record), IO.File.ReadAllText(record).Trim(), "")
+            If text <> "" Then Return text
             Threading.Thread.Sleep(50)
         Next
         Return Nothing
