@@ -138,7 +138,7 @@
         '
         Me.clmPort.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
         Me.clmPort.HeaderText = "Port"
-        Me.clmPort.MaxInputLength = 4
+        Me.clmPort.MaxInputLength = 5
         Me.clmPort.Name = "clmPort"
         Me.clmPort.Width = 49
         '

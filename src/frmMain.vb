@@ -25,8 +25,8 @@ Public Class frmMain
         ' When no proxy is reported, CurrentProxy keeps its last value, such as "Proxy Disabled"
         ' or "Auto Detect".
         If getCurrentProxy() <> "" Then
-            Dim normalFont As New Font(objServerList.Font, FontStyle.Regular)
-            Dim boldFont As New Font(objServerList.Font, FontStyle.Bold)
+            Static normalFont As New Font(objServerList.Font, FontStyle.Regular)
+            Static boldFont As New Font(objServerList.Font, FontStyle.Bold)
             CurrentProxy = getCurrentProxy()
             For Each item As ToolStripItem In objServerList.Items
                 If item.ToolTipText = CurrentProxy Then
@@ -234,7 +234,7 @@ Public Class frmMain
     End Sub
     Private Sub objTray_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles objTray.MouseMove
         checkCurrent()
-        ' NotifyIcon.Text is limited to 63 characters. A grid entry gives at most 50 + 1 + 4 = 55.
+        ' NotifyIcon.Text is limited to 63 characters. A grid entry gives at most 50 + 1 + 5 = 56.
         objTray.Text = CurrentProxy
     End Sub
     Private Sub DisableProxyToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DisableProxyToolStripMenuItem.Click
